@@ -27,26 +27,19 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub DoubleClickingTheSaveFolderOpensTheDialogAndCancelKeepsTheText()
+    Public Sub TheSaveFolderDialogFillsTheBoxWithTheChosenFolderAndCancelKeepsTheText()
         Using form As frmMain = ShownForm()
             form.txtSavePath.Text = sSaveFolder
-            Dim dialog As Form = Nothing
-            Dim closer As New Timer With {.Interval = 100}
-            AddHandler closer.Tick, Sub()
-                                        dialog = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot form)
-                                        If dialog IsNot Nothing Then
-                                            closer.Stop()
-                                            dialog.CancelButton.PerformClick()
-                                        End If
-                                    End Sub
-            closer.Start()
-
-            GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-                Invoke(form.txtSavePath, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
-
-            closer.Dispose()
-            Assert.NotNull(dialog)
+            Assert.True(DoubleClickSavePath(form, Sub(dialog) dialog.CancelButton.PerformClick()))
             Assert.Equal(sSaveFolder, form.txtSavePath.Text)
+
+            ' The dialog's tree starts at Desktop, whose first child is the Personal folder.
+            Assert.True(DoubleClickSavePath(form, Sub(dialog)
+                                                      Dim tree As TreeView = dialog.Controls.OfType(Of TreeView).First()
+                                                      tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                                                      dialog.AcceptButton.PerformClick()
+                                                  End Sub))
+            Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Personal), form.txtSavePath.Text)
         End Using
     End Sub
 
@@ -104,11 +97,12 @@ Public Class FrmMainTests
             Assert.StartsWith("<?xml version=""1.0"" encoding=""utf-8""?>", sXML)
             Assert.Equal({"alice", "bob", "carol"}, Xml.Linq.XDocument.Parse(sXML).Descendants("InstaUsername").Select(Function(x) x.Value))
 
-            ' A second fetch replaces the files of the first.
+            ' A second fetch replaces the files of the first, alice's profile picture by the icon now.
             MakePng(Path.Combine(sFeedFolder, "alice.png"), 6)
+            File.Delete(Path.Combine(sFeedFolder, "profiles", "alice.png"))
             form.btnFetch.PerformClick()
             Assert.Equal(File.ReadAllBytes(Path.Combine(sFeedFolder, "alice.png")), File.ReadAllBytes(Path.Combine(sSaveFolder, "1.png")))
-            Assert.Equal(igIcon, File.ReadAllBytes(Path.Combine(sSaveFolder, "User3.png")))
+            Assert.Equal(igIcon, File.ReadAllBytes(Path.Combine(sSaveFolder, "User1.png")))
         End Using
     End Sub
 

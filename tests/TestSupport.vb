@@ -17,6 +17,25 @@ Friend Module TestSupport
         Application.DoEvents()
     End Function
 
+    ''' <summary>Double-clicks the save-folder box and answers the dialog that opens; False when none opened.</summary>
+    Public Function DoubleClickSavePath(ByVal form As frmMain, ByVal answer As Action(Of Form)) As Boolean
+        Dim bOpened As Boolean = False
+        Dim answerer As New Timer With {.Interval = 100}
+        AddHandler answerer.Tick, Sub()
+                                      Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot form)
+                                      If dialog IsNot Nothing Then
+                                          answerer.Stop()
+                                          bOpened = True
+                                          answer(dialog)
+                                      End If
+                                  End Sub
+        answerer.Start()
+        GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(form.txtSavePath, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+        answerer.Dispose()
+        Return bOpened
+    End Function
+
     Public Function Logged(ByVal form As frmMain, ByVal sMSG As String) As Boolean
         Return form.lstLogs.Items.Cast(Of String).Any(Function(s) s.EndsWith(" > " & sMSG))
     End Function

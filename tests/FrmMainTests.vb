@@ -1,5 +1,3 @@
-Imports InstagramReader
-
 Public Class FrmMainTests
     Implements IDisposable
 

@@ -1,5 +1,3 @@
-Imports InstagramReader
-
 ' The form shares Mono's X connection and the process's XDG_DATA_HOME, so tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

@@ -93,9 +93,10 @@ Public Class frmMain
             Dim objRequest As WebRequest = WebRequest.Create(sURL)
             objRequest.Method = "GET"
 
-            Dim objStream As Stream
+            Dim objStream As Stream = Nothing
+            Dim objResponse As WebResponse = Nothing
             Try
-                Dim objResponse As WebResponse = objRequest.GetResponse()
+                objResponse = objRequest.GetResponse()
 
                 ' DirectCast throws when the response is not an HttpWebResponse, for example for a
                 ' file: URL; the catch below then turns that into a False result.
@@ -117,6 +118,8 @@ Public Class frmMain
             Catch ex As Exception
                 bErr = True
             Finally
+                If objStream IsNot Nothing Then objStream.Close()
+                If objResponse IsNot Nothing Then objResponse.Close()
                 GC.Collect()
             End Try
         Catch ex As Exception

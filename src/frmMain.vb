@@ -160,7 +160,7 @@ Public Class frmMain
     End Function
 
     Private Function DownloadImage(ByVal sSRC As String, ByVal sDirectory As String, ByVal sFileName As String) As Boolean
-        Dim objWEbClient As New WebClient
+        Dim objWebClient As New WebClient
         Dim bErr As Boolean = False
         Dim objDirInfo As New DirectoryInfo(sDirectory)
 
@@ -173,7 +173,7 @@ Public Class frmMain
         End If
 
         Try
-            objWEbClient.DownloadFile(sSRC, sDirectory + sFileName)
+            objWebClient.DownloadFile(sSRC, sDirectory + sFileName)
         Catch ex As Exception
             bErr = True
         End Try
@@ -202,7 +202,7 @@ Public Class frmMain
     End Function
 
     Private Function DownloadProfileImage(ByVal sSRC As String, ByVal sDirectory As String, ByVal sFileName As String) As Boolean
-        Dim objWEbClient As New WebClient
+        Dim objWebClient As New WebClient
         Dim bErr As Boolean = False
         Dim objDirInfo As New DirectoryInfo(sDirectory)
 
@@ -215,7 +215,7 @@ Public Class frmMain
         End If
 
         Try
-            objWEbClient.DownloadFile(sSRC, sDirectory + sFileName)
+            objWebClient.DownloadFile(sSRC, sDirectory + sFileName)
         Catch ex As Exception
             bErr = True
         End Try

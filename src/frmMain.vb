@@ -437,14 +437,14 @@ Public Class frmMain
             Dim iIndex As Integer
             For iIndex = 1 To iNumberOfImages
 
-                Dim sFileNameWithoutExt As String = sDirectory & iIndex & ".jpg"
-                Dim sFileNameWithExt As String = sDirectory & iIndex & ".png"
+                Dim sJpgFileName As String = sDirectory & iIndex & ".jpg"
+                Dim sPngFileName As String = sDirectory & iIndex & ".png"
                 ' At most one file per index is deleted: the .jpg when present, otherwise the
                 ' .png.
-                If IO.File.Exists(sFileNameWithoutExt) = True Then
-                    IO.File.Delete(sFileNameWithoutExt)
-                ElseIf IO.File.Exists(sFileNameWithExt) = True Then
-                    IO.File.Delete(sFileNameWithExt)
+                If IO.File.Exists(sJpgFileName) = True Then
+                    IO.File.Delete(sJpgFileName)
+                ElseIf IO.File.Exists(sPngFileName) = True Then
+                    IO.File.Delete(sPngFileName)
                 End If
 
             Next
@@ -468,12 +468,12 @@ Public Class frmMain
             Dim iIndex As Integer
             For iIndex = 1 To iNumberOfImages
 
-                Dim sFileNameWithoutExt As String = sDirectory & "User" & iIndex & ".jpg"
-                Dim sFileNameWithExt As String = sDirectory & "User" & iIndex & ".png"
-                If IO.File.Exists(sFileNameWithoutExt) = True Then
-                    IO.File.Delete(sFileNameWithoutExt)
-                ElseIf IO.File.Exists(sFileNameWithExt) = True Then
-                    IO.File.Delete(sFileNameWithExt)
+                Dim sJpgFileName As String = sDirectory & "User" & iIndex & ".jpg"
+                Dim sPngFileName As String = sDirectory & "User" & iIndex & ".png"
+                If IO.File.Exists(sJpgFileName) = True Then
+                    IO.File.Delete(sJpgFileName)
+                ElseIf IO.File.Exists(sPngFileName) = True Then
+                    IO.File.Delete(sPngFileName)
                 End If
 
             Next

@@ -547,7 +547,6 @@ Public Class frmMain
             sXML = Nothing
             writer.Dispose()
             writer = Nothing
-            sXML = Nothing
 
             Return True
 
@@ -606,7 +605,6 @@ Public Class frmMain
             sXML = Nothing
             writer.Dispose()
             writer = Nothing
-            sXML = Nothing
 
         Catch ex As Exception
             If ex.Message IsNot Nothing Then
